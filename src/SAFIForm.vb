@@ -1,0 +1,248 @@
+Imports Mellaria.SAF.SAFShared
+
+Public Class SAFIForm
+    ''' <summary>
+    ''' The innermost modal form owned, directly or indirectly, by SAFBaseForm becomes the dialog
+    ''' owner.
+    ''' </summary>
+    Public Shared SAFBaseForm As Form
+    Private Shared LightBoxCounter As Integer
+    Public Shared LightBoxEnabled As Boolean
+
+    Dim OwnerForm As System.Windows.Forms.IWin32Window
+
+    Dim mCursor As Cursor
+
+    ''' <summary>
+    ''' Rescales only direct children, keeping each child's size relative to the form font. Controls
+    ''' whose text is "..." keep their font. Does nothing in OldScaleMode.
+    ''' </summary>
+    Protected Sub SetChildsFont(ByVal Value As Font)
+        Dim mChild As Control
+        Dim lNewFactor As Single
+        Dim lldFontSize2 As Single
+1:      If SAFFormBase.OldScaleMode Then
+2:          Return
+3:      End If
+
+        ' An error on one child does not stop the loop.
+        On Error Resume Next
+4:      For Each mChild In Controls
+            lldFontSize2 = mChild.Font.Size
+            ' Example: a 12pt child on an 8pt form gives a factor of 1.5, so a 9pt Value yields
+            ' 13.5pt. The child's own style is added to Value's style.
+            lNewFactor = lldFontSize2 / Font.Size
+
+5:          If mChild.Font.Name <> Value.Name OrElse mChild.Font.Size <> mChild.Font.Size Then
+6:              If mChild.Text <> "..." Then
+7:                  mChild.Font = New Drawing.Font(Value.FontFamily, Value.Size * lNewFactor, Value.Style Or mChild.Font.Style)
+8:              End If
+9:          End If
+10:     Next
+    End Sub
+
+    Overloads Function ShowDialog() As System.Windows.Forms.DialogResult
+
+        If SAFBaseForm IsNot Nothing Then
+            SetChildsFont(SAFBaseForm.Font)
+        Else
+            SetChildsFont(SystemFonts.MessageBoxFont)
+        End If
+        If Not SAFBaseForm Is Nothing Then
+            ' The dialog attaches to the topmost modal chain, so it opens above any dialog that is
+            ' already open.
+            OwnerForm = GetOwnedForm(SAFBaseForm)
+            ShowLightBox(OwnerForm)
+            Return MyBase.ShowDialog(OwnerForm)
+        Else
+            If Not System.Diagnostics.Debugger.IsAttached Then
+                Return MyBase.ShowDialog()
+            Else
+                Return MyBase.ShowDialog(SAFBaseForm)
+            End If
+        End If
+
+    End Function
+
+    ''' <summary>
+    ''' Follows the first modal owned form at each level down to the deepest one. It returns f when
+    ''' there is none, or when enumeration fails before a deeper form is found.
+    ''' </summary>
+    Private Function GetOwnedForm(ByVal f As Form) As Form
+        Dim p As Form = Nothing
+
+        Dim l As Integer = 1
+        Try
+            l = 2
+            For Each ownedForm In f.OwnedForms
+                l = 3
+                If ownedForm.Modal Then
+                    l = 4
+                    p = GetOwnedForm(ownedForm)
+                    l = 5
+                    Exit For
+                End If
+                l = 7
+            Next
+            l = 8
+        Catch
+            l = 9
+        End Try
+        l = 10
+        If p Is Nothing Then
+            l = 11
+            p = f
+            l = 12
+        End If
+        l = 13
+
+        Return p
+    End Function
+    Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
+        Dim mShowMode As FormBorderStyle
+        Dim lSetting As String
+        Dim lValue As String
+        Dim mSize As System.Drawing.Size
+        Dim l As Integer = 1
+
+        MyBase.OnLoad(e)
+
+        l = 2
+        Try
+            l = 3
+
+            ' The key is "Dialog." plus the form name, the same key that OnFormClosing writes.
+            If RestorePlacement Then
+                lSetting = "Dialog." & Name
+                lValue = SharedSettings.SettingsValue(lSetting, "")
+
+                mShowMode = Me.FormBorderStyle
+                l = 4
+                Select Case mShowMode 'change the resizestyle of the borderstyle in order to set the max and min size
+                    Case FormBorderStyle.FixedToolWindow
+                        l = 5
+                        ' The size is saved only for fixed tool windows and restored after
+                        ' placement, so they take back their position but never a stored size.
+                        mSize = Size
+                        l = 6
+                        FormBorderStyle = FormBorderStyle.FixedDialog
+                        l = 7
+                    Case FormBorderStyle.SizableToolWindow
+                        l = 8
+                        FormBorderStyle = FormBorderStyle.Sizable
+                        l = 9
+                End Select
+                l = 10
+                WindowPlacement.SetPlacement(Handle, lValue)
+                l = 11
+                ' The original border style is put back after placement, so the swap is never
+                ' visible once loading ends.
+                FormBorderStyle = mShowMode
+                l = 12
+                If mShowMode = FormBorderStyle.FixedToolWindow Then
+                    l = 13
+                    Size = mSize
+                    l = 14
+                End If
+                l = 15
+            End If
+            l = 16
+        Catch
+            l = 17
+        End Try
+    End Sub
+    Protected Overrides Sub DestroyHandle()
+        MyBase.DestroyHandle()
+    End Sub
+    Protected Overrides Sub CreateHandle()
+        MyBase.CreateHandle()
+    End Sub
+
+    ''' <summary>
+    ''' Saves the placement whenever a handle exists, regardless of RestorePlacement and even if
+    ''' closing is cancelled.
+    ''' </summary>
+    Protected Overrides Sub OnFormClosing(ByVal e As System.Windows.Forms.FormClosingEventArgs)
+        Dim lName As String
+        Dim lValue As String
+        Dim lOldBorderStyle As Windows.Forms.FormBorderStyle
+        Dim l As Integer = 1
+        MyBase.OnFormClosing(e)
+
+        l = 2
+        Try
+            l = 3
+            If IsHandleCreated Then
+
+                lName = "Dialog." & Name
+                lOldBorderStyle = FormBorderStyle
+                l = 4
+                ' This is the same border-style swap as in OnLoad, so the saved value matches what
+                ' OnLoad restores.
+                Select Case lOldBorderStyle
+                    Case FormBorderStyle.FixedToolWindow
+                        l = 5
+                        FormBorderStyle = FormBorderStyle.FixedDialog
+                        l = 6
+                    Case FormBorderStyle.SizableToolWindow
+                        l = 7
+                        FormBorderStyle = FormBorderStyle.Sizable
+                        l = 8
+                End Select
+                lValue = WindowPlacement.GetPlacement(Handle)
+
+                l = 9
+                SharedSettings.SettingsValue(lName, Nothing) = lValue
+                l = 10
+                FormBorderStyle = lOldBorderStyle
+                l = 11
+            End If
+            l = 12
+        Catch
+            l = 13
+
+        End Try
+    End Sub
+
+    Public Overloads Function ShowDialog(ByVal owner As System.Windows.Forms.IWin32Window) As System.Windows.Forms.DialogResult
+        If SAFBaseForm IsNot Nothing Then
+            SetChildsFont(SAFBaseForm.Font)
+            ShowLightBox(SAFBaseForm)
+        Else
+            SetChildsFont(SystemFonts.MessageBoxFont)
+        End If
+        If owner Is Nothing Then
+            If SAFBaseForm IsNot Nothing Then
+                OwnerForm = GetOwnedForm(SAFBaseForm)
+            End If
+        Else
+            ' A Form owner is replaced by its innermost modal descendant. Any other window handle
+            ' is used as given.
+            If TypeOf (Control.FromHandle(owner.Handle)) Is Form Then
+                OwnerForm = GetOwnedForm(CType(Control.FromHandle(owner.Handle), Form))
+            Else
+                OwnerForm = owner
+            End If
+        End If
+
+        Dim res As DialogResult = MyBase.ShowDialog(OwnerForm)
+
+        Return res
+    End Function
+
+    Private Function ShowLightBox(ByVal owner As System.Windows.Forms.IWin32Window) As Boolean
+        Dim r As Boolean = False
+
+        Return r
+    End Function
+    Public Sub New()
+        InitializeComponent()
+
+        ' In OldScaleMode the form takes the message box font in regular style, and SetChildsFont
+        ' leaves its children alone.
+        If SAFFormBase.OldScaleMode Then
+            Font = New Drawing.Font(SystemFonts.MessageBoxFont, FontStyle.Regular)
+        End If
+        ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
+    End Sub
+End Class
