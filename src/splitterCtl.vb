@@ -5,9 +5,9 @@ Imports System.ComponentModel
 Partial Public Class SplitterCtl
     Implements ISupportInitialize
 
-    Private _SplitPosInPercents As Integer
+    Private _SplitPosInPercents As Integer = 50
     Private _SplitterDistance As Integer
-    Private _Orientation As Orientation
+    Private _Orientation As Orientation = Orientation.Vertical
     Private pt1 As Point
     Private pt2 As Point
     Private mpt1 As Point
@@ -16,7 +16,7 @@ Partial Public Class SplitterCtl
     Private panel2 As Rectangle
     Private splitPanel As Rectangle
     Private movingSplitPanel As Rectangle
-    Private _SplitterWidth As Integer
+    Private _SplitterWidth As Integer = 3
     Private _MouseDownInSplit As Boolean
     Private _initialized As Boolean
     Const WS_EX_NOACTIVATE As Integer = &H8000000

@@ -126,7 +126,7 @@ Namespace SAFGrid
 
         Public ReadOnly Property DataChanged As Boolean
             Get
-                Return IsCurrentCellDirty
+                Return IsCurrentCellDirty OrElse (IsEditing() AndAlso mEditor.Text <> CStr(CellValue(Row, Col)))
             End Get
         End Property
 
@@ -270,19 +270,29 @@ Namespace SAFGrid
 
         Protected Overrides Sub OnCellValueNeeded(e As DataGridViewCellValueEventArgs)
             MyBase.OnCellValueNeeded(e)
-            If mArray Is Nothing OrElse e.RowIndex > mArray.UpperBound(1) OrElse e.ColumnIndex > mArray.UpperBound(2) Then Exit Sub
-            Dim value As Object = mArray.Value(e.RowIndex, e.ColumnIndex)
-            Dim oCol As SGridColumn = SColumns(e.ColumnIndex)
+            e.Value = CellValue(e.RowIndex, e.ColumnIndex)
+        End Sub
+
+        ''' <summary>
+        ''' The array's value of a cell; for a check box, the value of the item whose text the array
+        ''' holds.
+        ''' </summary>
+        Private Function CellValue(iRow As Integer, iCol As Integer) As Object
+            If mArray Is Nothing OrElse iRow > mArray.UpperBound(1) OrElse iCol > mArray.UpperBound(2) Then Return Nothing
+            Dim value As Object = mArray.Value(iRow, iCol)
+            Dim oCol As SGridColumn = SColumns(iCol)
             If oCol IsNot Nothing AndAlso oCol.CheckBox AndAlso Not TypeOf value Is Boolean Then
-                ' A check box shows the value of the item whose text the array holds.
                 Dim oItem As SGValueItem = oCol.ValueItems.FindValue(value)
                 value = oItem IsNot Nothing AndAlso CBool(oItem.Value)
             End If
-            e.Value = value
-        End Sub
+            Return value
+        End Function
 
         Protected Overrides Sub OnCellValuePushed(e As DataGridViewCellValueEventArgs)
             MyBase.OnCellValuePushed(e)
+            ' Ending an edit pushes the value even when it was not changed.
+            Dim oldValue As Object = CellValue(e.RowIndex, e.ColumnIndex)
+            If Object.Equals(e.Value, oldValue) OrElse CStr(e.Value) = CStr(oldValue) Then Exit Sub
             CommitValue(e.RowIndex, e.ColumnIndex, e.Value)
         End Sub
 
