@@ -7,6 +7,7 @@ Public Class SAFIForm
     ''' </summary>
     Public Shared SAFBaseForm As Form
     Private Shared LightBoxCounter As Integer
+    Private Shared LightBox As LightBoxForm
     Public Shared LightBoxEnabled As Boolean
 
     Dim OwnerForm As System.Windows.Forms.IWin32Window
@@ -232,9 +233,30 @@ Public Class SAFIForm
 
     Private Function ShowLightBox(ByVal owner As System.Windows.Forms.IWin32Window) As Boolean
         Dim r As Boolean = False
+        Dim ownerForm As Form = TryCast(Control.FromHandle(owner.Handle), Form)
 
+        ' Nested dialogs share one overlay: each one counts up here and down when it closes, and
+        ' the last to close removes it. It starts transparent and fades in.
+        If LightBoxEnabled AndAlso ownerForm IsNot Nothing Then
+            If LightBoxCounter = 0 Then
+                LightBox = New LightBoxForm With {.Dialog = Me, .Bounds = ownerForm.Bounds, .Opacity = 0}
+                LightBox.Show(ownerForm)
+            End If
+            LightBoxCounter += 1
+            AddHandler FormClosed, AddressOf HideLightBox
+            r = True
+        End If
         Return r
     End Function
+
+    Private Sub HideLightBox(ByVal sender As Object, ByVal e As FormClosedEventArgs)
+        RemoveHandler FormClosed, AddressOf HideLightBox
+        LightBoxCounter -= 1
+        If LightBoxCounter = 0 Then
+            LightBox.Close()
+            LightBox = Nothing
+        End If
+    End Sub
     Public Sub New()
         InitializeComponent()
 

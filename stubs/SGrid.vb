@@ -386,7 +386,7 @@ Namespace SAFGrid
         ''' The part of the current row's cell that the cell button or drop-down takes, or an empty
         ''' rectangle.
         ''' </summary>
-        Private Function CellButtonBounds(iRow As Integer, iCol As Integer, cellBounds As Rectangle) As Rectangle
+        Friend Function CellButtonBounds(iRow As Integer, iCol As Integer, cellBounds As Rectangle) As Rectangle
             Dim oCol As SGridColumn = SColumns(iCol)
             If iRow <> Row OrElse oCol Is Nothing OrElse oCol.CheckBox OrElse oCol.IsCheckPresentation Then Return Rectangle.Empty
             If Not oCol.Button AndAlso Not oCol.hasValueItems Then Return Rectangle.Empty
@@ -469,6 +469,19 @@ Namespace SAFGrid
         End Sub
     End Class
 
+    ''' <summary>
+    ''' A text cell whose editor leaves room for the cell button or drop-down.
+    ''' </summary>
+    Public Class SGridCell
+        Inherits DataGridViewTextBoxCell
+
+        Public Overrides Sub PositionEditingControl(setLocation As Boolean, setSize As Boolean, cellBounds As Rectangle, cellClip As Rectangle, cellStyle As DataGridViewCellStyle, singleVerticalBorderAdded As Boolean, singleHorizontalBorderAdded As Boolean, isFirstDisplayedColumn As Boolean, isFirstDisplayedRow As Boolean)
+            Dim oButton As Rectangle = CType(DataGridView, SGrid).CellButtonBounds(DataGridView.CurrentCellAddress.Y, ColumnIndex, cellBounds)
+            If Not oButton.IsEmpty Then cellBounds.Width = oButton.Left - cellBounds.Left
+            MyBase.PositionEditingControl(setLocation, setSize, cellBounds, cellClip, cellStyle, singleVerticalBorderAdded, singleHorizontalBorderAdded, isFirstDisplayedColumn, isFirstDisplayedRow)
+        End Sub
+    End Class
+
     Public Class SGridColumn
         Inherits DataGridViewColumn
 
@@ -479,7 +492,7 @@ Namespace SAFGrid
         Public ReadOnly Property ValueItems As New SGValueItems
 
         Public Sub New()
-            MyBase.New(New DataGridViewTextBoxCell())
+            MyBase.New(New SGridCell())
             SortMode = DataGridViewColumnSortMode.NotSortable
         End Sub
 
@@ -492,7 +505,7 @@ Namespace SAFGrid
             End Get
             Set(value As Boolean)
                 mCheckBox = value
-                CellTemplate = If(value, CType(New DataGridViewCheckBoxCell(), DataGridViewCell), New DataGridViewTextBoxCell())
+                CellTemplate = If(value, CType(New DataGridViewCheckBoxCell(), DataGridViewCell), New SGridCell())
             End Set
         End Property
 
