@@ -15,6 +15,7 @@ Partial Class SAFFormBase
         '
         Me.ClientSize = New System.Drawing.Size(292, 260)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.KeyPreview = True
         Me.Name = "SAFFormBase"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "SAFFormBase"
