@@ -54,6 +54,8 @@ Public Class SAFIForm
             ' already open.
             OwnerForm = GetOwnedForm(SAFBaseForm)
             ShowLightBox(OwnerForm)
+            ' Owner puts the dialog in its owner's OwnedForms, where GetOwnedForm looks for it.
+            Owner = CType(OwnerForm, Form)
             Return MyBase.ShowDialog(OwnerForm)
         Else
             If Not System.Diagnostics.Debugger.IsAttached Then
@@ -226,6 +228,7 @@ Public Class SAFIForm
             End If
         End If
 
+        If TypeOf OwnerForm Is Form Then Owner = CType(OwnerForm, Form)
         Dim res As DialogResult = MyBase.ShowDialog(OwnerForm)
 
         Return res
@@ -253,7 +256,7 @@ Public Class SAFIForm
         RemoveHandler FormClosed, AddressOf HideLightBox
         LightBoxCounter -= 1
         If LightBoxCounter = 0 Then
-            LightBox.Close()
+            LightBox.Dispose()
             LightBox = Nothing
         End If
     End Sub
