@@ -1,4 +1,3 @@
-Imports System.Linq
 
 Public Class DialogTests
     Private BaseForm As Form
