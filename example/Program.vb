@@ -47,7 +47,6 @@ Public Class MainForm
     End Sub
 
     Private Sub FillSheet()
-        Dim p As BProps = Sheet.Properties
         AddEntry("grpMain", "Main", T.eptGroup).Expanded = True
         AddEntry("name", "Name", T.eptText).Value = "Example"
         AddEntry("visible", "Visible", T.eptBool).Value = 1
