@@ -64,6 +64,7 @@ Public Class PropSheetTests
         TypeText(Grid.EditingControl, "Red")
         EditRow(0)
         Assert.AreEqual(1, Sheet.Properties("list").Value)
+        Assert.AreEqual("text", Sheet.SelectedItem.Name)
         Assert.AreEqual({"list=1"}, Changes)
 
         AddHandler Sheet.ChangeProperty, Sub(s, e) e.Cancel = True
@@ -82,7 +83,8 @@ Public Class PropSheetTests
         Assert.AreEqual("No", ValueText(1))
 
         Sheet.Properties("text").Locked = True
-        EditRow(0)
+        Sheet.SelectedItem = Sheet.Properties("text")
+        Assert.AreEqual(0, Grid.Row)
         Assert.IsFalse(Grid.IsCurrentCellInEditMode)
         Sheet.Locked = True
         EditRow(4)
@@ -121,12 +123,18 @@ Public Class PropSheetTests
     End Sub
 
     <Test> Public Sub CellButtonRaisesButtonClickAndShowsTheNewText()
-        AddHandler Sheet.ButtonClick, Sub(s, e) e.Prop.Value = "clicked"
+        Dim clicks As Integer
+        AddHandler Sheet.ButtonClick, Sub(s, e)
+                                          clicks += 1
+                                          e.Prop.Value = "clicked " & clicks
+                                      End Sub
         EditRow(5)
         Dim cell As Rectangle = Grid.GetCellDisplayRectangle(3, 5, False)
         Raise(Grid, "CellMouseClick", New DataGridViewCellMouseEventArgs(3, 5, cell.Width - 5, 5, New MouseEventArgs(MouseButtons.Left, 1, cell.Right - 5, cell.Top + 5, 0)))
-        Assert.AreEqual("clicked", Grid.Text)
-        Assert.AreEqual("clicked", ValueText(5))
+        Assert.AreEqual("clicked 1", Grid.Text)
+        Assert.AreEqual("clicked 1", ValueText(5))
+        Raise(Grid, "KeyDown", New KeyEventArgs(Keys.F4))
+        Assert.AreEqual("clicked 2", Grid.Text)
     End Sub
 
     <Test> Public Sub DateTypingFillsInSeparatorsAndCtrlDGivesToday()
