@@ -108,7 +108,7 @@ Namespace SAFGrid
         End Function
 
         ''' <summary>
-        ''' The value of the item shown as display, or Nothing when none is.
+        ''' The item shown as display, or Nothing when none is.
         ''' </summary>
         Friend Function FindValue(display As Object) As SGValueItem
             For Each oItem As SGValueItem In mItems
