@@ -2,7 +2,8 @@
 ' a DataGridView in virtual mode over an SGXArray, with the events, properties and methods that
 ' PropSheet uses. The current row's cell of a column shows a button at its right when the column's
 ' Button is set, a drop-down of the value items' texts when it has value items, and a check box
-' that toggles between the two items when their presentation is CheckBox.
+' that toggles between the two items when their presentation is CheckBox. A CheckBox column draws
+' and toggles a check box in every row, drawn from the array.
 Namespace SAFGrid
 
     Public Class SGrid
@@ -323,12 +324,6 @@ Namespace SAFGrid
             If iRow < RowCount Then InvalidateRow(iRow)
         End Sub
 
-        Protected Overrides Sub OnCurrentCellDirtyStateChanged(e As EventArgs)
-            MyBase.OnCurrentCellDirtyStateChanged(e)
-            ' A check box commits as soon as it is clicked.
-            If IsCurrentCellDirty AndAlso TypeOf CurrentCell Is DataGridViewCheckBoxCell Then CommitEdit(DataGridViewDataErrorContexts.Commit)
-        End Sub
-
         Protected Overrides Sub OnCurrentCellChanged(e As EventArgs)
             MyBase.OnCurrentCellChanged(e)
             If Row = mLastRow AndAlso Col = mLastCol Then Exit Sub
@@ -388,20 +383,19 @@ Namespace SAFGrid
         ''' </summary>
         Friend Function CellButtonBounds(iRow As Integer, iCol As Integer, cellBounds As Rectangle) As Rectangle
             Dim oCol As SGridColumn = SColumns(iCol)
-            If iRow <> Row OrElse oCol Is Nothing OrElse oCol.CheckBox OrElse oCol.IsCheckPresentation Then Return Rectangle.Empty
+            If iRow <> Row OrElse oCol Is Nothing OrElse oCol.IsCheckPresentation Then Return Rectangle.Empty
             If Not oCol.Button AndAlso Not oCol.hasValueItems Then Return Rectangle.Empty
             Return New Rectangle(cellBounds.Right - CELL_BUTTON_WIDTH - 1, cellBounds.Top, CELL_BUTTON_WIDTH, cellBounds.Height - 1)
         End Function
 
         Protected Overrides Sub OnCellPainting(e As DataGridViewCellPaintingEventArgs)
             MyBase.OnCellPainting(e)
-            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse e.RowIndex <> Row Then Exit Sub
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
             Dim oCol As SGridColumn = SColumns(e.ColumnIndex)
-            If oCol Is Nothing Then Exit Sub
+            If oCol Is Nothing OrElse (e.RowIndex <> Row AndAlso Not oCol.CheckBox) Then Exit Sub
             If oCol.IsCheckPresentation Then
                 e.PaintBackground(e.CellBounds, True)
-                Dim oItem As SGValueItem = oCol.ValueItems.FindValue(e.Value)
-                Dim state As ButtonState = If(oItem IsNot Nothing AndAlso CBool(oItem.Value), ButtonState.Checked, ButtonState.Normal)
+                Dim state As ButtonState = If(IsChecked(e.RowIndex, e.ColumnIndex), ButtonState.Checked, ButtonState.Normal)
                 ControlPaint.DrawCheckBox(e.Graphics, e.CellBounds.Left + 3, e.CellBounds.Top + (e.CellBounds.Height - 13) \ 2, 13, 13, state)
                 e.Handled = True
                 Exit Sub
@@ -454,19 +448,27 @@ Namespace SAFGrid
         End Sub
 
         ''' <summary>
-        ''' Commits the other item's text to the current check box cell, unless BeforeColEdit
-        ''' refuses it.
+        ''' Commits the other item's text (a CheckBox column's other Boolean) to the current check
+        ''' box cell, unless BeforeColEdit refuses it.
         ''' </summary>
         Private Sub ToggleCheck()
             If Not AllowUpdate OrElse Row < 0 Then Exit Sub
             Dim e As New DataGridViewCellCancelEventArgs(Col, Row)
             RaiseEvent BeforeColEdit(Me, e)
             If e.Cancel Then Exit Sub
-            Dim oItems As SGValueItems = SColumns(Col).ValueItems
-            Dim oItem As SGValueItem = oItems.FindValue(mArray.Value(Row, Col))
-            Dim bChecked As Boolean = oItem IsNot Nothing AndAlso CBool(oItem.Value)
-            CommitValue(Row, Col, oItems.FindDisplayValue(Not bChecked))
+            Dim bChecked As Boolean = IsChecked(Row, Col)
+            CommitValue(Row, Col, If(SColumns(Col).CheckBox, Not bChecked, SColumns(Col).ValueItems.FindDisplayValue(Not bChecked)))
         End Sub
+
+        ''' <summary>
+        ''' Whether a check box cell holds the True item (a CheckBox column's True).
+        ''' </summary>
+        Private Function IsChecked(iRow As Integer, iCol As Integer) As Boolean
+            Dim value As Object = CellValue(iRow, iCol)
+            If TypeOf value Is Boolean Then Return CBool(value)
+            Dim oItem As SGValueItem = SColumns(iCol).ValueItems.FindValue(value)
+            Return oItem IsNot Nothing AndAlso CBool(oItem.Value)
+        End Function
     End Class
 
     ''' <summary>
@@ -485,7 +487,6 @@ Namespace SAFGrid
     Public Class SGridColumn
         Inherits DataGridViewColumn
 
-        Private mCheckBox As Boolean
         Private mButton As Boolean
         Public Property Locked As Boolean
         Public Property FetchStyle As Boolean
@@ -500,14 +501,6 @@ Namespace SAFGrid
         ''' Every cell of the column is a check box.
         ''' </summary>
         Public Property CheckBox As Boolean
-            Get
-                Return mCheckBox
-            End Get
-            Set(value As Boolean)
-                mCheckBox = value
-                CellTemplate = If(value, CType(New DataGridViewCheckBoxCell(), DataGridViewCell), New SGridCell())
-            End Set
-        End Property
 
         Public Property Button As Boolean
             Get
@@ -527,7 +520,7 @@ Namespace SAFGrid
 
         Friend ReadOnly Property IsCheckPresentation As Boolean
             Get
-                Return Not mCheckBox AndAlso ValueItems.Presentation = SGValueItems.ValueItemsType.ValueItemsPresentationCheckBox
+                Return CheckBox OrElse ValueItems.Presentation = SGValueItems.ValueItemsType.ValueItemsPresentationCheckBox
             End Get
         End Property
 

@@ -52,6 +52,11 @@ Public Class PropSheetTests
         Application.DoEvents()
     End Sub
 
+    Private Sub ClickCell(col As Integer, row As Integer)
+        Dim cell As Rectangle = Grid.GetCellDisplayRectangle(col, row, False)
+        Click(Grid, cell.X + 3, cell.Y + 3)
+    End Sub
+
     <Test> Public Sub EntriesShowTheirTexts()
         Assert.AreEqual(6, Grid.RowCount)
         Assert.AreEqual("list", CStr(Grid.Rows(2).Cells(2).FormattedValue))
@@ -107,19 +112,23 @@ Public Class PropSheetTests
         Sheet.Grouped = True
         Application.DoEvents()
         Assert.AreEqual(7, Grid.RowCount, "collapsed")
-        Dim cell As Rectangle = Grid.GetCellDisplayRectangle(0, 6, False)
-        Mouse(Grid, "MouseDown", cell.X + 3, cell.Y + 3)
-        Mouse(Grid, "MouseUp", cell.X + 3, cell.Y + 3)
-        Application.DoEvents()
+        ClickCell(0, 6)
         Assert.AreEqual(8, Grid.RowCount, "expanded")
         Assert.AreEqual("Inner", CStr(Grid.Rows(7).Cells(2).FormattedValue))
 
-        cell = Grid.GetCellDisplayRectangle(1, 6, False)
-        Mouse(Grid, "MouseDown", cell.X + 3, cell.Y + 3)
-        Mouse(Grid, "MouseUp", cell.X + 3, cell.Y + 3)
-        Application.DoEvents()
+        ClickCell(1, 6)
         Assert.IsTrue(Sheet.Properties("inner").Checked)
-        Assert.AreEqual(True, Grid.Rows(7).Cells(1).FormattedValue)
+        Assert.AreEqual(True, Grid.Rows(7).Cells(1).Value)
+    End Sub
+
+    <Test> Public Sub OneClickOnAnEntrysCheckCellTogglesItOnce()
+        Sheet.CheckBoxColumn = True
+        For Each expected As Boolean In {True, False}
+            ClickCell(1, 2)
+            Assert.AreEqual(expected, Sheet.Properties("list").Checked)
+            Assert.AreEqual(expected, Grid.Rows(2).Cells(1).Value)
+        Next
+        Assert.AreEqual(2, Changes.Count)
     End Sub
 
     <Test> Public Sub CellButtonRaisesButtonClickAndShowsTheNewText()

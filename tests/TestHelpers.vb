@@ -17,14 +17,26 @@ Module TestHelpers
         Raise(ctl, eventName, New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
     End Sub
 
+    Private Sub Send(ctl As Control, msg As Integer, wParam As Integer, lParam As Integer)
+        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {Message.Create(ctl.Handle, msg, New IntPtr(wParam), New IntPtr(lParam))})
+    End Sub
+
     ''' <summary>
     ''' Types each character as a WM_CHAR message.
     ''' </summary>
     Sub TypeText(ctl As Control, text As String)
-        Dim wndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
         For Each c As Char In text
-            wndProc.Invoke(ctl, {Message.Create(ctl.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero)})
+            Send(ctl, &H102, AscW(c), 0)
         Next
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' A left click as WM_LBUTTONDOWN and WM_LBUTTONUP messages.
+    ''' </summary>
+    Sub Click(ctl As Control, x As Integer, y As Integer)
+        Send(ctl, &H201, 1, y << 16 Or x)
+        Send(ctl, &H202, 0, y << 16 Or x)
         Application.DoEvents()
     End Sub
 
