@@ -32,11 +32,7 @@ Namespace VB6Helper
 
         Public ReadOnly Property Values As IEnumerable(Of TValue)
             Get
-                Dim oValues As New List(Of TValue)
-                For Each oKey As TKey In mKeys
-                    oValues.Add(mItems(oKey))
-                Next
-                Return oValues
+                Return mKeys.ConvertAll(Function(oKey) mItems(oKey))
             End Get
         End Property
 

@@ -275,18 +275,11 @@ Namespace SAFGrid
         End Sub
 
         ''' <summary>
-        ''' The array's value of a cell; for a check box, the value of the item whose text the array
-        ''' holds.
+        ''' The array's value of a cell, or Nothing outside the array.
         ''' </summary>
         Private Function CellValue(iRow As Integer, iCol As Integer) As Object
             If mArray Is Nothing OrElse iRow > mArray.UpperBound(1) OrElse iCol > mArray.UpperBound(2) Then Return Nothing
-            Dim value As Object = mArray.Value(iRow, iCol)
-            Dim oCol As SGridColumn = SColumns(iCol)
-            If oCol IsNot Nothing AndAlso oCol.CheckBox AndAlso Not TypeOf value Is Boolean Then
-                Dim oItem As SGValueItem = oCol.ValueItems.FindValue(value)
-                value = oItem IsNot Nothing AndAlso CBool(oItem.Value)
-            End If
-            Return value
+            Return mArray.Value(iRow, iCol)
         End Function
 
         Protected Overrides Sub OnCellValuePushed(e As DataGridViewCellValueEventArgs)
