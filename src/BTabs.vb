@@ -122,6 +122,8 @@ Imports Mellaria.SAF.VB6Helper
         On Error Resume Next
         
         oDTab = mCol.ItemByIndex(Index)
+        ' An index outside the tabs removes nothing and leaves the others as they are.
+        If oDTab Is Nothing Then Exit Sub
         
         With oDTab
             lLevel = .Level

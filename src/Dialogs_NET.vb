@@ -32,7 +32,8 @@ Private Sub frmFPicker_Activated(ByVal sender As Object, ByVal e As System.Event
         Handles MyBase.Activated
     ' Finds the node for the remembered field name. Sort reorders the nodes, so the selection is
     ' set again after sorting.
-    Dim NodeA As TreeNode() = TreeView1.Nodes.Find(StrConv(mOldText, vbLowerCase), True)
+    ' With no field name remembered there is no node to look up, and Find refuses an empty key.
+    Dim NodeA As TreeNode() = If(String.IsNullOrEmpty(mOldText), New TreeNode() {}, TreeView1.Nodes.Find(StrConv(mOldText, vbLowerCase), True))
     If NodeA.Length > 0 Then
         TreeView1.SelectedNode = NodeA(0)
     End If

@@ -302,10 +302,12 @@ Partial Public Class PropSheet
                         End If
                     End With
 
-                    RaiseEvent ChangeProperty(Me, New ChangePropertyEventArgs(thisProp, thisProp.Value, Cancel))
-                    ' The flag makes the next Refresh copy this group's new check state to its
-                    ' items.
-                    thisProp.SetCheckedToSubItems = True
+                    Dim changeEA As ChangePropertyEventArgs = New ChangePropertyEventArgs(thisProp, thisProp.Value, Cancel)
+                    RaiseEvent ChangeProperty(Me, changeEA)
+                    ' A vetoed toggle is undone, and the next Refresh shows the old check again.
+                    ' Otherwise the flag makes the next Refresh copy this group's new check state
+                    ' to its items.
+                    If changeEA.Cancel Then thisProp.Checked = Not thisProp.Checked Else thisProp.SetCheckedToSubItems = True
                     BeginInvoke(New PostEventDelegate(AddressOf PropGrid_PostEvent), MSG_ME_REFRESH)
 
                 End If
@@ -479,9 +481,10 @@ PropGrid_RowColChange_ErrHandler:
 
                     PropDlgColor.FullOpen = True
                     PropDlgColor.Color = System.Drawing.ColorTranslator.FromOle(CInt(.Value))
-                    PropDlgColor.ShowDialog()
+                    ' Cancel leaves the colour as it was, with no ChangeProperty.
+                    Dim colorResult As Windows.Forms.DialogResult = PropDlgColor.ShowDialog()
 
-                    If Err.Number = 0 Then
+                    If Err.Number = 0 And colorResult <> Windows.Forms.DialogResult.Cancel Then
 
                         Dim lNewColor As Integer
                         ' The value is stored as an OLE colour, which is 0x00BBGGRR. Pure red
@@ -511,10 +514,10 @@ PropGrid_RowColChange_ErrHandler:
                     PropDlgOpen.CheckPathExists = True
                     PropDlgOpen.Filter = .Filter_Renamed
                     PropDlgOpen.FileName = CStr(.Value)
-                    PropDlgOpen.ShowDialog()
+                    Dim fileResult As Windows.Forms.DialogResult = PropDlgOpen.ShowDialog()
 
-                    If Err.Number = 0 Then
-                        Dim sNewValue As String = PropDlgOpen.FileName  'az "otthoni" kód szerint nem tette lehetővé a cancel-t!
+                    If Err.Number = 0 And fileResult <> Windows.Forms.DialogResult.Cancel Then
+                        Dim sNewValue As String = PropDlgOpen.FileName
                         Dim e As ChangePropertyEventArgs = New ChangePropertyEventArgs(thisProp, sNewValue, Cancel)
                         RaiseEvent ChangeProperty(Me, e)
                         If Not e.Cancel Then
@@ -1105,7 +1108,7 @@ Refresh_ErrHandler:
                 KeyAscii = 0
             End If
             mdf_Process = True
-        ElseIf SelTextWhole And (KeyAscii = Keys.Add Or KeyAscii = Asc("+")) And Not TimeEntry Then
+        ElseIf SelTextWhole And KeyAscii = Asc("+") And Not TimeEntry Then
             s.EditActive = True
             ' OA dates count whole days, so adding 1 to ToOADate moves the date exactly one day
             ' forward. A text that does not parse makes CDate fail, and the key is then left to On
@@ -1114,7 +1117,7 @@ Refresh_ErrHandler:
             s.SelStart = 0
             s.SelLength = Len(s.Text)
             KeyAscii = 0
-        ElseIf SelTextWhole And (KeyAscii = Keys.Subtract Or KeyAscii = Asc("-")) And Not TimeEntry Then
+        ElseIf SelTextWhole And KeyAscii = Asc("-") And Not TimeEntry Then
             s.EditActive = True
             s.Text = Mellaria.SAF.VB6Helper.VB6Helper.Vb6Format(Date.FromOADate(CDate(s.Text).ToOADate - 1), SystemDateFormat)
             s.SelStart = 0

@@ -34,7 +34,7 @@ Public Class SAFIForm
             ' 13.5pt. The child's own style is added to Value's style.
             lNewFactor = lldFontSize2 / Font.Size
 
-5:          If mChild.Font.Name <> Value.Name OrElse mChild.Font.Size <> mChild.Font.Size Then
+5:          If mChild.Font.Name <> Value.Name OrElse mChild.Font.Size <> Value.Size Then
 6:              If mChild.Text <> "..." Then
 7:                  mChild.Font = New Drawing.Font(Value.FontFamily, Value.Size * lNewFactor, Value.Style Or mChild.Font.Style)
 8:              End If

@@ -320,7 +320,7 @@ Public Class Tabber2
     Private Sub HScroll_Change(ByVal sender As Object, ByVal e As EventArgs) Handles HorScroll.ValueChanged
         RaiseEvent Change(Me, e)
     End Sub
-    Private Overloads Sub HScroll_Scroll(ByVal sender As Object, ByVal e As ScrollEventArgs) Handles HorScroll.Scroll
+    Private Overloads Sub HScroll_Scroll(ByVal sender As Object, ByVal e As ScrollEventArgs)
         MyBase.OnScroll(e)
     End Sub
 
@@ -432,13 +432,14 @@ Public Class Tabber2
                 tabpolygon(3).X = .Left_Renamed + .Width
                 tabpolygon(3).Y = If(.Selected, -1, 0)
 
-                e.Graphics.DrawPolygon(pDarkPen, tabpolygon)
-
                 If .Selected Then
                     e.Graphics.FillPolygon(bSelectedBrush, tabpolygon)
                 Else
                     e.Graphics.FillPolygon(bNotSelectedBrush, tabpolygon)
                 End If
+
+                ' The outline is drawn over the fill, so it stays visible.
+                e.Graphics.DrawPolygon(pDarkPen, tabpolygon)
 
                 ' The text starts 0.8 heights in to clear the slanted left side.
                 e.Graphics.DrawString(.Caption, xl, bTextBrush, .Left_Renamed + 0.8 * .Height, If(.Selected, -1, 0))
@@ -487,8 +488,10 @@ Public Class Tabber2
                 End If
         End Select
 
-        ' Every notification, including caption, add and remove, ends by scrolling to StartTab.
+        ' Every notification, including caption, add and remove, ends by scrolling to StartTab. A
+        ' removal can leave StartTab past the last tab, so it is brought back to the last one.
         If StartTab = 0 Then StartTab = Index
+        If StartTab > mTabs.Count Then StartTab = mTabs.Count
         RePositPic()
     End Sub
     Private Sub HorScroll_Scroll(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.ScrollEventArgs) Handles HorScroll.Scroll

@@ -101,11 +101,13 @@ Public NotInheritable Class WindowPlacement
    End Sub
 
    ''' <summary>
-   ''' Returns the current placement as XML text that SetPlacement accepts.
+   ''' Returns the current placement as XML text that SetPlacement accepts. Throws when the
+   ''' placement cannot be read, so no zeroed placement is ever returned.
    ''' </summary>
    Public Shared Function GetPlacement(ByVal windowHandle As IntPtr) As String
       Dim placement As New S_WINDOWPLACEMENT()
-      GetWindowPlacement(windowHandle, placement)
+      placement.length = Marshal.SizeOf(GetType(S_WINDOWPLACEMENT))
+      If Not GetWindowPlacement(windowHandle, placement) Then Throw New System.ComponentModel.Win32Exception()
 
       Using memoryStream As New MemoryStream()
          Using xmlTextWriter As New XmlTextWriter(memoryStream, Encoding.ASCII)

@@ -28,7 +28,7 @@ Partial Public Class SplitterCtl
     Private _p1collapsed As Boolean
     Private _p2collapsed As Boolean
     ''' <summary>
-    ''' These bounds are fractions of the control's extent and are applied only when Panel1 is
+    ''' These bounds are fractions of the control's extent and are applied only when a panel is
     ''' fixed.
     ''' </summary>
     Private Const _barmin = 0.05
@@ -65,6 +65,8 @@ Partial Public Class SplitterCtl
                 End If
                 _LUPanel = Value
             Else
+                ' A control already placed here is given back its Dock and removed first.
+                If _LUPanel IsNot Nothing AndAlso _LUPanel IsNot Value Then LUPanel = Nothing
                 _LUPanel = Value
                 ' The caller's Dock is saved before it is cleared, because a docked child would
                 ' override the bounds that RecalculateSplitPos assigns by hand. Setting Nothing
@@ -99,6 +101,7 @@ Partial Public Class SplitterCtl
                 End If
                 _RDPanel = Value
             Else
+                If _RDPanel IsNot Nothing AndAlso _RDPanel IsNot Value Then RDPanel = Nothing
                 _RDPanel = Value
                 ' The caller's Dock is saved, then cleared so the hand-assigned bounds hold. The
                 ' saved value is restored when this is set to Nothing.
@@ -166,12 +169,11 @@ Partial Public Class SplitterCtl
             If Not (Me.DesignMode) Then
                 If _Orientation = Orientation.Horizontal Then
                     ' Outside design mode the percentage is recomputed from the stored distance
-                    ' and rounded to an Integer, so 150 px of 445 px gives 33.7, reported as 34. A
-                    ' zero Height or Width here produces an infinite or undefined quotient that
-                    ' cannot convert to Integer.
-                    _SplitPosInPercents = _SplitterDistance / (Me.Height / 100)
+                    ' and rounded to an Integer, so 150 px of 445 px gives 33.7, reported as 34. At a
+                    ' zero Height or Width the last percentage is kept.
+                    If Me.Height > 0 Then _SplitPosInPercents = _SplitterDistance / (Me.Height / 100)
                 Else
-                    _SplitPosInPercents = _SplitterDistance / (Me.Width / 100)
+                    If Me.Width > 0 Then _SplitPosInPercents = _SplitterDistance / (Me.Width / 100)
                 End If
             End If
 
@@ -213,17 +215,18 @@ Partial Public Class SplitterCtl
 
             pt1.X = 0
 
-            ' With FixedPanel.Panel2 neither branch runs, so pt1 keeps the coordinate from the
-            ' previous layout.
             If FixedPanel = FixedPanel.None Then
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 ' New code to work in SCS
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 pt1.Y = Me.Height / 100 * _SplitPosInPercents
-            ElseIf FixedPanel = Windows.Forms.FixedPanel.Panel1 Then
+            Else
                 ' With Panel1 fixed, the pixel distance is kept but clamped to 5%–95% of the
                 ' extent. For example, 10 px of 310 px is 3.2%, which is raised to 15.5 and stored
-                ' as 16.
+                ' as 16. With Panel2 fixed, the distance first moves by as much as the extent
+                ' changed since the last layout (panel2 still ends at the old extent), so Panel2
+                ' keeps its size.
+                If FixedPanel = Windows.Forms.FixedPanel.Panel2 AndAlso panel2.Bottom > 0 Then _SplitterDistance += Me.Height - panel2.Bottom
                 If _SplitterDistance / Me.Height < _barmin Then
                     _SplitterDistance = Me.Height * _barmin
                 ElseIf _SplitterDistance / Me.Height > _barmax Then
@@ -242,7 +245,8 @@ Partial Public Class SplitterCtl
                 ' New code to work in SCS
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 pt1.X = Me.Width / 100 * _SplitPosInPercents
-            ElseIf FixedPanel = Windows.Forms.FixedPanel.Panel1 Then
+            Else
+                If FixedPanel = Windows.Forms.FixedPanel.Panel2 AndAlso panel2.Right > 0 Then _SplitterDistance += Me.Width - panel2.Right
                 If _SplitterDistance / Me.Width < _barmin Then
                     _SplitterDistance = Me.Width * _barmin
                 ElseIf _SplitterDistance / Me.Width > _barmax Then

@@ -23,6 +23,8 @@ Public Class CollectionTests
             captions.Add(tabs.ItemByIndex(i).Caption)
         Next
         Assert.AreEqual({"A", "B", "C", "D"}, captions)
+        tabs.Remove(9)
+        Assert.AreEqual({1, 2, 3, 4}, {tabs.ItemByIndex(1).Index, tabs.ItemByIndex(2).Index, tabs.ItemByIndex(3).Index, tabs.ItemByIndex(4).Index})
 
         tabs.ItemByIndex(2).Selected = True
         tabs.ItemByIndex(4).Selected = True

@@ -39,6 +39,13 @@ Public Class ControlTests
         Assert.AreEqual(-strip.Tabs.ItemByIndex(4).Left_Renamed, pic.Left)
         Mouse(strip.Controls("CmdLeft"), "MouseDown", 1, 1)
         Assert.AreEqual(-strip.Tabs.ItemByIndex(3).Left_Renamed, pic.Left)
+
+        ' Removing tabs while the last one is shown first keeps the buttons working.
+        Mouse(strip.Controls("CmdBottom"), "MouseDown", 1, 1)
+        strip.Tabs.Remove(1)
+        strip.Tabs.Remove(1)
+        Mouse(strip.Controls("CmdLeft"), "MouseDown", 1, 1)
+        Assert.AreEqual(0, pic.Left)
     End Sub
 
     <Test> Public Sub ScrollBarKeepsMaxAcrossLargeChangeAndLaysOutBesideTheTabs()
@@ -92,6 +99,9 @@ Public Class ControlTests
         Assert.AreEqual(1, moved)
         Assert.AreEqual(50, splitter.SplitPos)
         Assert.AreEqual(200, left.Width)
+
+        splitter.LUPanel = New Panel()
+        Assert.IsFalse(splitter.Controls.Contains(left))
     End Sub
 
     <Test> Public Sub SplitterCollapsesTurnsAndClampsAFixedPanel()
@@ -112,6 +122,15 @@ Public Class ControlTests
         Assert.AreEqual(20, left.Width)
         splitter.SplitPos = 99
         Assert.AreEqual(380, left.Width)
+
+        splitter.FixedPanel = FixedPanel.Panel2
+        splitter.SplitPos = 50
+        splitter.Width = 500
+        Assert.AreEqual(197, right.Width)
+        Assert.AreEqual(300, left.Width)
+        Assert.AreEqual(60, splitter.SplitPos)
+        splitter.Width = 0
+        Assert.AreEqual(60, splitter.SplitPos)
     End Sub
 
     <Test> Public Sub StyledControlsFollowTheSharedFlatStyle()

@@ -44,6 +44,10 @@ Public Class DialogTests
     <Test> Public Sub DialogIsOwnedByTheInnermostModalForm()
         Dim outer As New SAFIForm(), inner As New SAFIForm()
         Dim innerOwner As Form = Nothing
+        ' A child in the base font's family but at another size keeps its size relative to the form.
+        BaseForm.Font = New Font(outer.Font.FontFamily, outer.Font.Size * 2)
+        Dim label As New Label With {.Font = New Font(outer.Font.FontFamily, outer.Font.Size * 3)}
+        outer.Controls.Add(label)
         ShowDialog(outer, Sub()
                               ShowDialog(inner, Sub()
                                                     innerOwner = inner.Owner
@@ -53,6 +57,7 @@ Public Class DialogTests
                           End Sub)
         Assert.AreSame(outer, innerOwner)
         Assert.AreSame(BaseForm, outer.Owner)
+        Assert.AreEqual(BaseForm.Font.Size * 3, label.Font.Size, 0.01)
     End Sub
 
     <Test> Public Sub FormBaseTakesBackgroundColorAndTellsACloseFromCode()
@@ -117,6 +122,8 @@ Public Class DialogTests
         Dim tree As TreeView = FindChild(Of TreeView)(picker)
         Dim openAfterOK As Boolean
         ShowDialog(picker, Sub()
+                               ' No FieldName was set.
+                               Raise(picker, "Activated", EventArgs.Empty)
                                tree.SelectedNode = tree.Nodes("customer")
                                picker.cmdOK.PerformClick()
                                openAfterOK = picker.Visible

@@ -116,6 +116,12 @@ Public Class PropSheetTests
         Assert.AreEqual(8, Grid.RowCount, "expanded")
         Assert.AreEqual("Inner", CStr(Grid.Rows(7).Cells(2).FormattedValue))
 
+        Dim veto As Boolean = True
+        AddHandler Sheet.ChangeProperty, Sub(s, e) e.Cancel = veto
+        ClickCell(1, 6)
+        Assert.IsFalse(group.Checked)
+        Assert.AreEqual(False, Grid.Rows(6).Cells(1).Value)
+        veto = False
         ClickCell(1, 6)
         Assert.IsTrue(Sheet.Properties("inner").Checked)
         Assert.AreEqual(True, Grid.Rows(7).Cells(1).Value)
@@ -144,6 +150,14 @@ Public Class PropSheetTests
         Assert.AreEqual("clicked 1", ValueText(5))
         Raise(Grid, "KeyDown", New KeyEventArgs(Keys.F4))
         Assert.AreEqual("clicked 2", Grid.Text)
+
+        Add("colour", T.eptColor, 255)
+        Sheet.Refresh()
+        EditRow(6)
+        CancelNextDialog()
+        Raise(Grid, "KeyDown", New KeyEventArgs(Keys.F4))
+        Assert.AreEqual(255, Sheet.Properties("colour").Value)
+        Assert.IsEmpty(Changes)
     End Sub
 
     <Test> Public Sub DateTypingFillsInSeparatorsAndCtrlDGivesToday()

@@ -52,6 +52,20 @@ Module TestHelpers
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Closes the next modal dialog that opens with Cancel, as its Cancel button would.
+    ''' </summary>
+    Sub CancelNextDialog()
+        Dim timer As New Timer With {.Interval = 100, .Enabled = True}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
+                                   If dialog IsNot Nothing Then
+                                       timer.Dispose()
+                                       dialog.DialogResult = DialogResult.Cancel
+                                   End If
+                               End Sub
+    End Sub
+
     Function ShowInForm(ctl As Control, Optional width As Integer = 600, Optional height As Integer = 400) As Form
         Dim f As New Form With {.ClientSize = New Size(width, height)}
         f.Controls.Add(ctl)
