@@ -307,7 +307,11 @@ Partial Public Class PropSheet
                     ' A vetoed toggle is undone, and the next Refresh shows the old check again.
                     ' Otherwise the flag makes the next Refresh copy this group's new check state
                     ' to its items.
-                    If changeEA.Cancel Then thisProp.Checked = Not thisProp.Checked Else thisProp.SetCheckedToSubItems = True
+                    If changeEA.Cancel Then
+                        thisProp.Checked = Not thisProp.Checked
+                    Else
+                        thisProp.SetCheckedToSubItems = True
+                    End If
                     BeginInvoke(New PostEventDelegate(AddressOf PropGrid_PostEvent), MSG_ME_REFRESH)
 
                 End If
