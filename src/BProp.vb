@@ -136,11 +136,7 @@ Option Explicit On
 
     Property Value() As Object
         Get
-            If IsReference(mValue) Then
-                Value = mValue
-            Else
-                Value = mValue
-            End If
+            Value = mValue
         End Get
         Set(ByVal Value As Object)
             mValue = Value
@@ -225,18 +221,10 @@ Option Explicit On
 
     Property Tag() As Object
         Get
-            If IsReference(mTag) Then
-                Tag = mTag
-            Else
-                Tag = mTag
-            End If
+            Tag = mTag
         End Get
         Set(ByVal Value As Object)
-            If IsReference(Value) And Not TypeOf Value Is String Then
-                mTag = Value
-            Else
-                mTag = Value
-            End If
+            mTag = Value
         End Set
     End Property
 
@@ -269,22 +257,10 @@ Option Explicit On
 
     Property DatabaseValue() As Object
         Get
-
-            On Error Resume Next
-
-            If IsReference(mDatabaseValue) Then
-                DatabaseValue = mDatabaseValue
-                Exit Property
-            End If
             DatabaseValue = mDatabaseValue
-
         End Get
         Set(ByVal Value As Object)
-            If IsReference(Value) And Not TypeOf Value Is String Then
-                mDatabaseValue = Value
-            Else
-                mDatabaseValue = Value
-            End If
+            mDatabaseValue = Value
         End Set
     End Property
 

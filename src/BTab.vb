@@ -109,18 +109,10 @@ Option Explicit On
 
     Property Tag() As Object
         Get
-            If IsReference(mvarTag) Then
-                Tag = mvarTag
-            Else
-                Tag = mvarTag
-            End If
+            Tag = mvarTag
         End Get
         Set(ByVal Value As Object)
-            If IsReference(Value) And Not TypeOf Value Is String Then
-                mvarTag = Value
-            Else
-                mvarTag = Value
-            End If
+            mvarTag = Value
         End Set
     End Property
 
