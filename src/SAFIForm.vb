@@ -21,7 +21,7 @@ Public Class SAFIForm
     Protected Sub SetChildsFont(ByVal Value As Font)
         Dim mChild As Control
         Dim lNewFactor As Single
-        Dim lldFontSize2 As Single
+        Dim lChildFontSize As Single
 1:      If SAFFormBase.OldScaleMode Then
 2:          Return
 3:      End If
@@ -29,10 +29,10 @@ Public Class SAFIForm
         ' An error on one child does not stop the loop.
         On Error Resume Next
 4:      For Each mChild In Controls
-            lldFontSize2 = mChild.Font.Size
+            lChildFontSize = mChild.Font.Size
             ' Example: a 12pt child on an 8pt form gives a factor of 1.5, so a 9pt Value yields
             ' 13.5pt. The child's own style is added to Value's style.
-            lNewFactor = lldFontSize2 / Font.Size
+            lNewFactor = lChildFontSize / Font.Size
 
 5:          If mChild.Font.Name <> Value.Name OrElse mChild.Font.Size <> Value.Size Then
 6:              If mChild.Text <> "..." Then
@@ -74,30 +74,18 @@ Public Class SAFIForm
     Private Function GetOwnedForm(ByVal f As Form) As Form
         Dim p As Form = Nothing
 
-        Dim l As Integer = 1
         Try
-            l = 2
             For Each ownedForm In f.OwnedForms
-                l = 3
                 If ownedForm.Modal Then
-                    l = 4
                     p = GetOwnedForm(ownedForm)
-                    l = 5
                     Exit For
                 End If
-                l = 7
             Next
-            l = 8
         Catch
-            l = 9
         End Try
-        l = 10
         If p Is Nothing Then
-            l = 11
             p = f
-            l = 12
         End If
-        l = 13
 
         Return p
     End Function
@@ -106,13 +94,10 @@ Public Class SAFIForm
         Dim lSetting As String
         Dim lValue As String
         Dim mSize As System.Drawing.Size
-        Dim l As Integer = 1
 
         MyBase.OnLoad(e)
 
-        l = 2
         Try
-            l = 3
 
             ' The key is "Dialog." plus the form name, the same key that OnFormClosing writes.
             If RestorePlacement Then
@@ -120,38 +105,24 @@ Public Class SAFIForm
                 lValue = SharedSettings.SettingsValue(lSetting, "")
 
                 mShowMode = Me.FormBorderStyle
-                l = 4
                 Select Case mShowMode 'change the resizestyle of the borderstyle in order to set the max and min size
                     Case FormBorderStyle.FixedToolWindow
-                        l = 5
                         ' The size is saved only for fixed tool windows and restored after
                         ' placement, so they take back their position but never a stored size.
                         mSize = Size
-                        l = 6
                         FormBorderStyle = FormBorderStyle.FixedDialog
-                        l = 7
                     Case FormBorderStyle.SizableToolWindow
-                        l = 8
                         FormBorderStyle = FormBorderStyle.Sizable
-                        l = 9
                 End Select
-                l = 10
                 WindowPlacement.SetPlacement(Handle, lValue)
-                l = 11
                 ' The original border style is put back after placement, so the swap is never
                 ' visible once loading ends.
                 FormBorderStyle = mShowMode
-                l = 12
                 If mShowMode = FormBorderStyle.FixedToolWindow Then
-                    l = 13
                     Size = mSize
-                    l = 14
                 End If
-                l = 15
             End If
-            l = 16
         Catch
-            l = 17
         End Try
     End Sub
     Protected Overrides Sub DestroyHandle()
@@ -169,40 +140,27 @@ Public Class SAFIForm
         Dim lName As String
         Dim lValue As String
         Dim lOldBorderStyle As Windows.Forms.FormBorderStyle
-        Dim l As Integer = 1
         MyBase.OnFormClosing(e)
 
-        l = 2
         Try
-            l = 3
             If IsHandleCreated Then
 
                 lName = "Dialog." & Name
                 lOldBorderStyle = FormBorderStyle
-                l = 4
                 ' This is the same border-style swap as in OnLoad, so the saved value matches what
                 ' OnLoad restores.
                 Select Case lOldBorderStyle
                     Case FormBorderStyle.FixedToolWindow
-                        l = 5
                         FormBorderStyle = FormBorderStyle.FixedDialog
-                        l = 6
                     Case FormBorderStyle.SizableToolWindow
-                        l = 7
                         FormBorderStyle = FormBorderStyle.Sizable
-                        l = 8
                 End Select
                 lValue = WindowPlacement.GetPlacement(Handle)
 
-                l = 9
                 SharedSettings.SettingsValue(lName, Nothing) = lValue
-                l = 10
                 FormBorderStyle = lOldBorderStyle
-                l = 11
             End If
-            l = 12
         Catch
-            l = 13
 
         End Try
     End Sub
@@ -229,9 +187,7 @@ Public Class SAFIForm
         End If
 
         If TypeOf OwnerForm Is Form Then Owner = CType(OwnerForm, Form)
-        Dim res As DialogResult = MyBase.ShowDialog(OwnerForm)
-
-        Return res
+        Return MyBase.ShowDialog(OwnerForm)
     End Function
 
     Private Function ShowLightBox(ByVal owner As System.Windows.Forms.IWin32Window) As Boolean

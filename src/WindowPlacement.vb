@@ -62,40 +62,28 @@ Public NotInheritable Class WindowPlacement
    End Sub
 
    Public Shared Sub SetPlacement(ByVal windowHandle As IntPtr, ByVal placementXml As String)
-      Dim errorLine As Integer = 1
       ' Null or empty XML means nothing was saved, so the window keeps its current placement.
       If String.IsNullOrEmpty(placementXml) Then
-         errorLine = 2
          Return
       End If
 
       Dim xmlBytes() As Byte = encoding.GetBytes(placementXml)
-      errorLine = 4
       Try
          Dim placement As S_WINDOWPLACEMENT
-         errorLine = 5
          Using memoryStream As New MemoryStream(xmlBytes)
-            errorLine = 6
             placement = CType(serializer.Deserialize(memoryStream), S_WINDOWPLACEMENT)
-            errorLine = 7
          End Using
 
-         errorLine = 8
          ' Set after deserializing, so stored XML cannot change the size that SetWindowPlacement
          ' expects.
          placement.length = Marshal.SizeOf(GetType(S_WINDOWPLACEMENT))
-         errorLine = 9
          ' Stored flags are cleared so none of them is applied on restore.
          placement.flags = 0
-         errorLine = 10
          ' A minimized state is restored as normal, so the window never reopens minimized; other
          ' states pass through unchanged.
          placement.showCmd = If((placement.showCmd = SW_SHOWMINIMIZED), SW_SHOWNORMAL, placement.showCmd)
-         errorLine = 11
          SetWindowPlacement(windowHandle, placement)
-         errorLine = 12
       Catch ex As InvalidOperationException
-         errorLine = 13
          ' Parsing placement XML failed. Fail silently.
       End Try
    End Sub
