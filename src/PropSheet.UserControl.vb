@@ -62,7 +62,7 @@ Partial Public Class PropSheet
 
             bCheckBoxColumn = Value
 
-            PropGrid.Columns(1).Visible = bCheckBoxColumn
+            PropGrid.Columns(eColumns.eCheck).Visible = bCheckBoxColumn
         End Set
     End Property
 
@@ -611,7 +611,7 @@ PropGrid_RowColChange_ErrHandler:
 
         If Not Me.DesignMode Then
             PropGrid.Array = mArray
-            With CType(PropGrid.Columns(0), System.Windows.Forms.DataGridViewImageColumn)
+            With PropGrid.Columns(eColumns.eExpand)
                 .DefaultCellStyle.BackColor = System.Drawing.SystemColors.ButtonFace
             End With
         End If
@@ -824,7 +824,7 @@ Refresh_ErrHandler:
         ' Other types try to match the typed text against the column's display values, which is
         ' how a list caption becomes its stored value.
         If IsNothing(NewValue) OrElse CStr(NewValue) = "" Then
-            If CStr(txtToConvert) <> "" Then
+            If txtToConvert <> "" Then
                 If thisProp.PType = BProp.enuPropTypes.eptHotkey Then
                     Beep()
                     eventArgs.Cancel = True
@@ -1056,7 +1056,7 @@ Refresh_ErrHandler:
         Dim SelTextWhole As Boolean
         Dim DateInput As String
         Dim Rep As String
-        Dim Timemaschk As Integer
+        Dim OldSelStart As Integer
 
         On Error Resume Next
 
@@ -1072,7 +1072,7 @@ Refresh_ErrHandler:
         ' SelTextWhole is true only when the whole non-empty text is selected. The +/- day
         ' stepping below depends on that.
         SelTextWhole = s.Text = s.SelText And s.SelLength > 0
-        If CStr(Mask) <> "" Then
+        If Mask <> "" Then
             DateInput = Mask
             If InStr(DateInput, ":") > 0 Then
                 TimeEntry = True
@@ -1089,24 +1089,24 @@ Refresh_ErrHandler:
             s.SelStart = 0
             s.SelLength = Len(s.Text)
             KeyAscii = 0
-        ElseIf KeyAscii = 8 Then
+        ElseIf KeyAscii = Asc(vbBack) Then
 
             ' When the character before the caret is the separator, two characters are stepped
             ' back so the separator and the digit before it are both selected for overwrite.
             If s.SelStart > 1 Then
                 'Get out the period when is needed
-                mdf_Text = CStr(s.Text)
-                If Mid(CStr(s.Text), s.SelStart, 1) = PeriodChar Then
+                mdf_Text = s.Text
+                If Mid(s.Text, s.SelStart, 1) = PeriodChar Then
                     'How to calculate DateText here can see when changed mdf_Text....
-                    DateText = Strings.Left(CStr(s.Text), s.SelStart - 2)
+                    DateText = Strings.Left(s.Text, s.SelStart - 2)
                 Else
-                    DateText = Strings.Left(CStr(s.Text), s.SelStart - 1)
+                    DateText = Strings.Left(s.Text, s.SelStart - 1)
                 End If
                 s.SelStart = Len(DateText)
                 s.SelLength = Len(s.Text) - Len(DateText)
                 mdf_SelLength = 0
             ElseIf s.SelStart = 1 Then
-                s.Text = CStr(s.Text)
+                s.Text = s.Text
                 s.SelStart = 0
                 s.SelLength = Len(s.Text)
                 KeyAscii = 0
@@ -1137,7 +1137,7 @@ Refresh_ErrHandler:
                 s.SelLength = Len(s.Text) - 3
                 KeyAscii = 0
             ElseIf Len(s.Text) < Len(DateInput) Then
-                mdf_Text = ((Mellaria.SAF.VB6Helper.VB6Helper.Vb6Format(Today, DateInput)))
+                mdf_Text = Mellaria.SAF.VB6Helper.VB6Helper.Vb6Format(Today, DateInput)
                 ' On a partly typed entry a separator key jumps to the next segment. The remainder
                 ' is filled from the current date's template, and the rest is selected for
                 ' overwrite.
@@ -1156,50 +1156,50 @@ Refresh_ErrHandler:
                 ElseIf TimeEntry And s.SelStart > FirstPeriodPos Then
                     KeyAscii = 0
                 End If
-            ElseIf s.SelStart > 1 And Mid(CStr(s.Text), If(s.SelStart = 0, 1, s.SelStart), 1) = PeriodChar And s.SelStart = SecondPeriodPos Then
+            ElseIf s.SelStart > 1 And Mid(s.Text, If(s.SelStart = 0, 1, s.SelStart), 1) = PeriodChar And s.SelStart = SecondPeriodPos Then
                 KeyAscii = 0
-            ElseIf Strings.Left(CStr(s.SelText), 1) = PeriodChar Then
+            ElseIf Strings.Left(s.SelText, 1) = PeriodChar Then
                 s.SelStart = s.SelStart + 1
                 s.SelLength = Len(s.Text) - s.SelStart
                 KeyAscii = 0
             ElseIf s.SelLength = 0 Then
                 If Len(s.Text) < Len(DateInput) Then
-                    mdf_Text = ((Mellaria.SAF.VB6Helper.VB6Helper.Vb6Format(Today, DateInput)))
+                    mdf_Text = Mellaria.SAF.VB6Helper.VB6Helper.Vb6Format(Today, DateInput)
                 Else
-                    mdf_Text = CStr(s.Text)
+                    mdf_Text = s.Text
                 End If
                 KeyAscii = 0
                 mdf_SelStart = s.SelStart
                 mdf_SelLength = s.SelLength
                 mdf_Process = True
-            ElseIf Mid(CStr(s.SelText), 2, 1) = PeriodChar And Not (Mid(CStr(s.Text), s.SelStart, 1) = "0") Then
+            ElseIf Mid(s.SelText, 2, 1) = PeriodChar And Not (Mid(s.Text, s.SelStart, 1) = "0") Then
                 'Insert a "0" when a number between a PeriodChar
                 s.EditActive = True
-                Timemaschk = s.SelStart
-                Rep = Strings.Left(CStr(s.Text), s.SelStart) & " " & Strings.Right(CStr(s.Text), Len(CStr(s.Text)) - s.SelStart - 1)
+                OldSelStart = s.SelStart
+                Rep = Strings.Left(s.Text, s.SelStart) & " " & Strings.Right(s.Text, Len(s.Text) - s.SelStart - 1)
                 s.Text = Rep
                 s.Text = Mellaria.SAF.VB6Helper.VB6Helper.Vb6Format(s.Text, DateInput)
-                s.SelStart = Timemaschk + 2
+                s.SelStart = OldSelStart + 2
                 s.SelLength = Len(s.Text) - s.SelStart
                 KeyAscii = 0
-            ElseIf Mid(CStr(s.SelText), 3, 1) = PeriodChar Then
+            ElseIf Mid(s.SelText, 3, 1) = PeriodChar Then
                 s.SelStart = s.SelStart + 3
                 s.SelLength = Len(s.Text) - s.SelStart
                 KeyAscii = 0
-            ElseIf Mid(CStr(s.SelText), 2, 1) = PeriodChar Then
+            ElseIf Mid(s.SelText, 2, 1) = PeriodChar Then
                 s.SelStart = s.SelStart + 2
                 s.SelLength = Len(s.Text) - s.SelStart
                 KeyAscii = 0
-            ElseIf InStr(1, CStr(s.SelText), PeriodChar) < 1 Then
+            ElseIf InStr(1, s.SelText, PeriodChar) < 1 Then
                 KeyAscii = 0
             End If
         ElseIf s.SelStart >= 10 Or (s.SelStart >= Len(DateInput) And KeyAscii <> Asc(vbBack) And KeyAscii <> Keys.Delete) Then
             KeyAscii = 0
         ElseIf IsNumeric(ChrW(KeyAscii)) Or KeyAscii < 32 Or ChrW(KeyAscii) = PeriodChar Then
             If Len(s.Text) < Len(DateInput) Then
-                mdf_Text = ((Mellaria.SAF.VB6Helper.VB6Helper.Vb6Format(Today, DateInput)))
+                mdf_Text = Mellaria.SAF.VB6Helper.VB6Helper.Vb6Format(Today, DateInput)
             Else
-                mdf_Text = CStr(s.Text)
+                mdf_Text = s.Text
             End If
             mdf_SelStart = s.SelStart
             mdf_SelLength = s.SelLength
