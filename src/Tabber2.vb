@@ -271,12 +271,11 @@ Public Class Tabber2
 
         End Get
         Set(ByVal value As Integer)
-            Dim nValue As Integer = value
             ' The old LargeChange must still be read here, before it is replaced, so that Max
             ' stays the same. With Maximum 109, changing LargeChange from 10 to 5 gives Maximum
             ' 104, and Max stays 100.
-            HorScroll.Maximum = HorScroll.Maximum + nValue - HorScroll.LargeChange
-            HorScroll.LargeChange = nValue
+            HorScroll.Maximum = HorScroll.Maximum + value - HorScroll.LargeChange
+            HorScroll.LargeChange = value
         End Set
     End Property
     ' SelectedItem: Wrapper to SelectedItem in the collection
@@ -332,9 +331,9 @@ Public Class Tabber2
         Dim nx As Integer = 0
         ' Raising Resize and resizing PicTabs below can start another paint; the flag makes that
         ' nested call return without drawing.
-        Static Ffact As Boolean
-        If Ffact Then Exit Sub
-        Ffact = True
+        Static InPaint As Boolean
+        If InPaint Then Exit Sub
+        InPaint = True
 
         Dim gTab As BTab, sKey As String
 
@@ -345,8 +344,8 @@ Public Class Tabber2
                 Dim nHeight As Integer
                 ' Selected tabs are measured bold, so their width already allows for the heavier
                 ' text.
-                Dim xl As Font = VB6Helper.VB6Helper.ChangeFontStyle(PicTabs.Font, FontStyle.Bold, .Selected)
-                Dim sz As SizeF = e.Graphics.MeasureString(.Caption, xl)
+                Dim oFont As Font = VB6Helper.VB6Helper.ChangeFontStyle(PicTabs.Font, FontStyle.Bold, .Selected)
+                Dim sz As SizeF = e.Graphics.MeasureString(.Caption, oFont)
                 nHeight = CInt(sz.Height)
                 If nHeight > tabmaxheight Then
                     tabmaxheight = nHeight
@@ -360,8 +359,8 @@ Public Class Tabber2
             With gTab
                 Dim nWidth As Integer
                 .Left_Renamed = nx
-                Dim xl As Font = VB6Helper.VB6Helper.ChangeFontStyle(PicTabs.Font, FontStyle.Bold, .Selected)
-                Dim sz As SizeF = e.Graphics.MeasureString(.Caption, xl)
+                Dim oFont As Font = VB6Helper.VB6Helper.ChangeFontStyle(PicTabs.Font, FontStyle.Bold, .Selected)
+                Dim sz As SizeF = e.Graphics.MeasureString(.Caption, oFont)
                 If .Height <> tabmaxheight Then
                     varHeightChanged = True
                 End If
@@ -399,12 +398,12 @@ Public Class Tabber2
         e.Graphics.DrawLine(pDarkPen, 0, 0, PicTabs.Width, 0)
 
         Dim i As Integer
-        ' Step True is -1, so FromTop(0) is painted last and lies over its neighbours where their
-        ' slants overlap.
-        For i = mTabs.Count - 1 To 0 Step True
+        ' Painted from the oldest selection down, so FromTop(0) is painted last and lies over its
+        ' neighbours where their slants overlap.
+        For i = mTabs.Count - 1 To 0 Step -1
             Me.tabPaint(i, e)
         Next
-        Ffact = False
+        InPaint = False
     End Sub
     Private Sub tabPaint(ByRef Index As Integer, ByVal e As PaintEventArgs)
         Dim gTab As BTab
@@ -415,7 +414,7 @@ Public Class Tabber2
         If Not IsNothing(gTab) Then
             With gTab
 
-                Dim xl As Font = VB6Helper.VB6Helper.ChangeFontStyle(PicTabs.Font, FontStyle.Bold, .Selected)
+                Dim oFont As Font = VB6Helper.VB6Helper.ChangeFontStyle(PicTabs.Font, FontStyle.Bold, .Selected)
 
                 ' calc the polygone
                 tabpolygon(0).X = .Left_Renamed
@@ -442,7 +441,7 @@ Public Class Tabber2
                 e.Graphics.DrawPolygon(pDarkPen, tabpolygon)
 
                 ' The text starts 0.8 heights in to clear the slanted left side.
-                e.Graphics.DrawString(.Caption, xl, bTextBrush, .Left_Renamed + 0.8 * .Height, If(.Selected, -1, 0))
+                e.Graphics.DrawString(.Caption, oFont, bTextBrush, .Left_Renamed + 0.8 * .Height, If(.Selected, -1, 0))
             End With
         End If
     End Sub
