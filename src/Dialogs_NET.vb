@@ -114,20 +114,20 @@ End Sub
 ''' </summary>
 Public Function AddNode(ByVal Item As String, Optional ByVal Folder As Boolean = False, Optional ByVal Parent As String = "", Optional ByVal Node_1_N As Boolean = False) As TreeNode
     Dim N As TreeNode
-    Dim I As String
+    Dim sImageKey As String
     If Folder Then
         If Node_1_N Then
-            I = "cfs"
+            sImageKey = "cfs"
         Else
-            I = "cf"
+            sImageKey = "cf"
         End If
     Else
-        I = "item"
+        sImageKey = "item"
     End If
     If Parent = "" Then
-        N = TreeView1.Nodes.Add(StrConv(Item, VbStrConv.Lowercase), Item, I)
+        N = TreeView1.Nodes.Add(StrConv(Item, VbStrConv.Lowercase), Item, sImageKey)
     Else
-        N = TreeView1.Nodes.Find(StrConv(Parent, VbStrConv.Lowercase), True)(0).Nodes.Add(If(Item <> "", StrConv(Parent & "." & Item, VbStrConv.Lowercase), ""), Item, I)
+        N = TreeView1.Nodes.Find(StrConv(Parent, VbStrConv.Lowercase), True)(0).Nodes.Add(If(Item <> "", StrConv(Parent & "." & Item, VbStrConv.Lowercase), ""), Item, sImageKey)
     End If
     If Folder Then
         If Node_1_N Then
@@ -141,8 +141,7 @@ End Function
 
 Public Property FieldName() As String
     Get
-        Dim sFName As String = txtField.Text
-        Return sFName
+        Return txtField.Text
     End Get
     Set(ByVal Value As String)
         ' Also remembered so the matching node is preselected on activation.
@@ -165,7 +164,7 @@ Private Sub frmFPicker_FormClosing(ByVal sender As Object, ByVal e As System.Win
 End Sub
 
 
-Private Sub ComboTree_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
+Private Sub frmFPicker_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
         Handles MyBase.VisibleChanged
     mVisible = Visible
 End Sub
