@@ -84,7 +84,7 @@ Imports Mellaria.SAF.VB6Helper
         
         oTab.CB_Tabs = Me
         oTab.Key = Key
-        oTab.Index = mCol.count + 1
+        oTab.Index = mCol.Count + 1
         ' Level equals the count before adding, so a new tab starts last in selection order.
         oTab.Level = mCol.Count
         oTab.Height = mHeight
@@ -102,7 +102,7 @@ Imports Mellaria.SAF.VB6Helper
         'renumber the index numbers for keys after
         If BeforeIndex = -1 And AfterIndex = -1 Then
             ' An appended tab lands last, so only its own Index needs setting.
-            oTab.Index = mCol.count
+            oTab.Index = mCol.Count
         Else
             For lPCount = 1 To mCol.Count
                 oDTab = mCol.ItemByIndex(lPCount)
@@ -117,7 +117,7 @@ Imports Mellaria.SAF.VB6Helper
     
     Public Sub Remove(Index As Integer)
         Dim bSelected As Boolean, iIndex As Integer, lLevel As Integer
-        Dim oDTab As BTab, lSHLevel As Integer
+        Dim oDTab As BTab, lNextSelected As Integer
         
         On Error Resume Next
         
@@ -144,7 +144,7 @@ Imports Mellaria.SAF.VB6Helper
                     If .Level = 0 Then
                         ' Index has already been decremented here, so this is the position after
                         ' removal.
-                        lSHLevel = .Index
+                        lNextSelected = .Index
                     End If
                 End If
             End With
@@ -155,7 +155,7 @@ Imports Mellaria.SAF.VB6Helper
         ' Removing the selected tab hands selection to the next most recent one, and ntfyRemove is
         ' not raised on this path.
         If bSelected Then
-            mCol.ItemByIndex(lSHLevel).Selected = True
+            mCol.ItemByIndex(lNextSelected).Selected = True
             Exit Sub
         End If
         
@@ -180,8 +180,7 @@ Imports Mellaria.SAF.VB6Helper
         ' Only tabs above the chosen tab's old level move down by one, so levels stay a gap-free 0
         ' to Count-1 sequence.
         For Each oTab As BTab In mCol.Values
-            oDTab = oTab
-            With oDTab
+            With oTab
                 If .Index = Index Then
                     .Level = 0
                     .fSelected = True

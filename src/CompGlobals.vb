@@ -61,7 +61,7 @@ ErrNoKey:
         On Error GoTo ErrNoKey
         If KeyShift Like "*,*" Then
             KeyAr = Split(KeyShift, ",")
-            GetKeyNameS = GetKeyName((CShort(KeyAr(0))), CShort(KeyAr(1)))
+            GetKeyNameS = GetKeyName(CShort(KeyAr(0)), CShort(KeyAr(1)))
         End If
 ErrNoKey:
     End Function

@@ -366,7 +366,6 @@ Partial Public Class SplitterCtl
 
     '----------------------------------------------------------------------------------------------------
     Private Sub AddedControl_Move(ByVal sender As Object, ByVal e As EventArgs) Handles AddedControl.Move
-        Dim ctl As Control = CType(sender, Control)
 
     End Sub
 
