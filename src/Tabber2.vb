@@ -407,7 +407,7 @@ Public Class Tabber2
     End Sub
     Private Sub tabPaint(ByRef Index As Integer, ByVal e As PaintEventArgs)
         Dim gTab As BTab
-        Dim tabpolygon(3) As Point, x As Integer
+        Dim tabpolygon(3) As Point
 
         gTab = mTabs.FromTop(Index)
 
